@@ -104,22 +104,18 @@ Public Class BExCompression
         arrayOutputStream = New java.io.ByteArrayOutputStream
         returnVector = New System.Collections.ArrayList
 
-        ' The loop ends at end of stream, or after any read that returns less than a full
-        ' buffer.
+        ' The loop ends at end of stream, where the read returns -1 and nothing is written.
         While Not zin.eos
             ' A fresh buffer is allocated on every pass.
             ReDim returnArray(cBufferLength - 1)
             charRead = zin.read(returnArray, 0, cBufferLength)
-            arrayOutputStream.write(returnArray, 0, charRead)
+            If charRead > 0 Then arrayOutputStream.write(returnArray, 0, charRead)
 
             ' bytesRead counts passes through the loop, not bytes.
             Diagnostics.Trace.WriteLine("BExCompression.DeCompress:" & bytesRead & ":" & charRead.ToString)
             Diagnostics.Trace.Flush()
 
             bytesRead = bytesRead + 1
-            If charRead < cBufferLength Then
-                Exit While
-            End If
         End While
 
         returnString = com.ms.vjsharp.struct.JavaStructMarshalHelper.convertToString(arrayOutputStream.toByteArray())

@@ -19,4 +19,13 @@ Public Class BExCompressionTests
     Public Sub SupportsCompressionWhenTheRuntimeLoads()
         Assert.True(BExCompression.SupportsCompression)
     End Sub
+
+    <Fact>
+    Public Sub RoundTripsTheEmptyTextAndATextOfManyReads()
+        Dim random As New Random(1)
+        Dim large As New String(Enumerable.Range(0, 3000000).Select(Function(i) ChrW(32 + random.Next(400))).ToArray())
+        For Each text As String In {"", large}
+            Assert.Equal(text, BExCompression.DeCompress(BExCompression.Compress(text)))
+        Next
+    End Sub
 End Class
