@@ -59,6 +59,7 @@ Public Class BExCompression
         zout.write(inputArray, 0, inputArray.Length)
         zout.finish()
         zout.deflate()
+        zout.close()
 
         inputArray = arrayOutputStream.toByteArray()
 
@@ -117,6 +118,7 @@ Public Class BExCompression
 
             bytesRead = bytesRead + 1
         End While
+        zin.close()
 
         returnString = com.ms.vjsharp.struct.JavaStructMarshalHelper.convertToString(arrayOutputStream.toByteArray())
 
