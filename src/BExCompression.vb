@@ -86,8 +86,8 @@ Public Class BExCompression
         Dim inputArray() As SByte
         Dim returnString As String
         Dim zin As java.util.zip.GZIPInputStream
+        Dim passCount As Integer
         Dim bytesRead As Integer
-        Dim charRead As Integer
         Dim arrayOutputStream As java.io.ByteArrayOutputStream
         Dim returnArray() As SByte
         Dim returnVector As ArrayList
@@ -109,14 +109,13 @@ Public Class BExCompression
         While Not zin.eos
             ' A fresh buffer is allocated on every pass.
             ReDim returnArray(cBufferLength - 1)
-            charRead = zin.read(returnArray, 0, cBufferLength)
-            If charRead > 0 Then arrayOutputStream.write(returnArray, 0, charRead)
+            bytesRead = zin.read(returnArray, 0, cBufferLength)
+            If bytesRead > 0 Then arrayOutputStream.write(returnArray, 0, bytesRead)
 
-            ' bytesRead counts passes through the loop, not bytes.
-            Diagnostics.Trace.WriteLine("BExCompression.DeCompress:" & bytesRead & ":" & charRead.ToString)
+            Diagnostics.Trace.WriteLine("BExCompression.DeCompress:" & passCount & ":" & bytesRead.ToString)
             Diagnostics.Trace.Flush()
 
-            bytesRead = bytesRead + 1
+            passCount = passCount + 1
         End While
         zin.close()
 
