@@ -90,7 +90,6 @@ Public Class BExCompression
         Dim bytesRead As Integer
         Dim arrayOutputStream As java.io.ByteArrayOutputStream
         Dim returnArray() As SByte
-        Dim returnVector As ArrayList
         Dim t As Long = DateTime.Now.Ticks
 
         '=== convert Base64 string to outputstream_array
@@ -103,7 +102,6 @@ Public Class BExCompression
         '=== convert signed byte array to uncompressed string ====           
         zin = New java.util.zip.GZIPInputStream(New java.io.ByteArrayInputStream(inputArray), cBufferLength)
         arrayOutputStream = New java.io.ByteArrayOutputStream
-        returnVector = New System.Collections.ArrayList
 
         ' The loop ends at end of stream, where the read returns -1 and nothing is written.
         While Not zin.eos
