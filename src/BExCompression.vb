@@ -24,8 +24,7 @@ Public Class BExCompression
             ' cannot be found, the call fails with FileNotFoundException. Any other exception
             ' is not caught here and reaches the caller.
             Try
-                Dim dummyString As String = ""
-                Compress(dummyString)
+                Compress("")
                 Return True
             Catch oEx As FileNotFoundException
                 Diagnostics.Trace.WriteLine("BExCompression.SupportsCompression: Compression NOT supported" & vbCrLf & oEx.Message)
