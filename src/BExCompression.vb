@@ -70,7 +70,7 @@ Public Class BExCompression
 
         '=== convert byte array to base64 string 
         returnString = Convert.ToBase64String(outputArray)
-        Diagnostics.Trace.WriteLine("BExCompression.Compress: " & (CType((DateTime.Now.Ticks - t), Double) / 100000).ToString & "s")
+        Diagnostics.Trace.WriteLine("BExCompression.Compress: " & ((DateTime.Now.Ticks - t) / 100000).ToString & "s")
         Return returnString
     End Function
 
@@ -118,7 +118,7 @@ Public Class BExCompression
 
         returnString = com.ms.vjsharp.struct.JavaStructMarshalHelper.convertToString(arrayOutputStream.toByteArray())
 
-        Diagnostics.Trace.WriteLine("BExCompression.Decompress: " & (CType((DateTime.Now.Ticks - t), Double) / 100000).ToString & "s")
+        Diagnostics.Trace.WriteLine("BExCompression.Decompress: " & ((DateTime.Now.Ticks - t) / 100000).ToString & "s")
         Return returnString
     End Function
 
